@@ -28,11 +28,11 @@ Public Class FormMain
     Private tempopendir0 As String
     Private tempopendir As String
     ''' <summary>
-    ''' Unicode marshals the paths as UTF-16 strings. VWSoundOpen is declared the same way.
+    ''' MarshalAs LPWStr hands the paths over as UTF-16 strings. VWSoundOpen is declared the same way.
     ''' </summary>
     Private Declare Unicode Function VWFileConvert Lib "VWFileConvert.dll" Alias "VWFileConvert" (ByVal VWhand As IntPtr, _
-              ByVal VPathfrom As String, _
-              ByVal VPathto As String, _
+              <MarshalAs(UnmanagedType.LPWStr)> ByVal VPathfrom As String, _
+              <MarshalAs(UnmanagedType.LPWStr)> ByVal VPathto As String, _
               ByVal VCodec As Integer, _
               ByVal VSamp As Integer, _
               ByVal VBit As Integer, _
@@ -44,7 +44,7 @@ Public Class FormMain
                              ByRef nn As Integer) As Integer
     '判定用
     Private Declare Function VWSoundClose Lib "VWSound.dll" Alias "VWSoundClose" (ByVal handle As IntPtr) As Integer
-    Private Declare Unicode Function VWSoundOpen Lib "VWSound.dll" Alias "VWSoundOpen" (ByVal filename As String, ByVal nstart As Long, ByVal nend As Long, ByVal hwnd As IntPtr) As IntPtr
+    Private Declare Unicode Function VWSoundOpen Lib "VWSound.dll" Alias "VWSoundOpen" (<MarshalAs(UnmanagedType.LPWStr)> ByVal filename As String, ByVal nstart As Long, ByVal nend As Long, ByVal hwnd As IntPtr) As IntPtr
     Private Declare Function VWSoundGetFileInfo Lib "VWSound.dll" Alias "VWSoundGetFileInfo" (ByVal handle As IntPtr, ByRef fileinfo As VWFILEINFO) As Integer
 
     Private hwndf As IntPtr
@@ -116,7 +116,7 @@ trapfolder:
         Dim windowsdrive As String
 
         windowsdir = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
-        windowsdrive = windowsdir.Substring(0, 2)
+        windowsdrive = Strings.Left(windowsdir, 2)
         ' Sox must sit at a fixed folder on the Windows drive. For example, "C:\Windows" gives
         ' "C:" and then "C:\SolreZo\sox.exe".
         soxcommand = windowsdrive + "\SolreZo\sox.exe"
@@ -129,7 +129,7 @@ trapfolder:
             soxdirecsoucre = GcListB.Items.Item(k).Text
             ' The target keeps only the source's base name. "a.mp3" and "a.wma" both map to
             ' "a.wav" in the same folder.
-            soxterget = tempopath + System.IO.Path.GetFileNameWithoutExtension(soxdirecsoucre) + ".wav"
+            soxterget = System.IO.Path.GetFullPath(tempopath + System.IO.Path.GetFileNameWithoutExtension(soxdirecsoucre) + ".wav")
             hwndrec = VWSoundOpen(soxdirecsoucre, 0, 0, Me.Handle)
             kk = VWSoundGetFileInfo(hwndrec, wfileinfo)
             ' Only 24-bit sources go to sox. Every other depth goes through VWFileConvert.
@@ -141,7 +141,7 @@ trapfolder:
 
                 sInfo = New System.Diagnostics.ProcessStartInfo()
                 '実行するファイルのパスを指定する
-                sInfo.FileName = soxcommand
+                sInfo.FileName = System.IO.Path.GetFullPath(soxcommand)
                 sInfo.RedirectStandardInput = True
                 sInfo.RedirectStandardOutput = True
                 ' UseShellExecute must be False for the stream redirection above, and
@@ -189,7 +189,7 @@ trapfolder:
         ProgressBarResist.Value = 0
         MsgBox("変換が完了しました。", MB_TOPMOST Or MsgBoxStyle.MsgBoxSetForeground, "WAVコンバータ")
         ' This opens the folder as typed in the box, without the appended separator.
-        Process.Start(TxtBFolderName.Text)
+        Process.Start("explorer.exe", TxtBFolderName.Text)
         Exit Sub
 endconvert:
         MsgBox("エラーが発生しました。", MB_TOPMOST Or MsgBoxStyle.MsgBoxSetForeground, "WAVコンバータ")
