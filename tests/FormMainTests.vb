@@ -99,7 +99,7 @@ Public Class FormMainTests
     End Sub
 
     <Fact>
-    Public Sub DragEnterCopiesFileDropsOnly()
+    Public Sub OnlyFileDropsAreTaken()
         Using form As New FormMain
             Dim files As New DragEventArgs(New DataObject(DataFormats.FileDrop, {"/music/a.mp3"}), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
             Dim text As New DragEventArgs(New DataObject(DataFormats.Text, "/music/a.mp3"), 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy)
@@ -107,6 +107,8 @@ Public Class FormMainTests
             Raise(form.GcListB, "DragEnter", text)
             Assert.Equal(DragDropEffects.Copy, files.Effect)
             Assert.Equal(DragDropEffects.None, text.Effect)
+            Assert.Empty(Answer(Sub() Raise(form.GcListB, "DragDrop", text)))
+            Assert.Empty(Listed(form))
         End Using
     End Sub
 
