@@ -80,8 +80,8 @@ trapfolder:
         Dim soxcommand As String
         Dim soxterget As String
         Dim soxdirecsoucre As String
-        ' Any runtime error in the conversion shows one message, then End stops the whole
-        ' application. Files already written stay in the folder.
+        ' Any runtime error in the conversion, or a conversion that fails, shows one message, then
+        ' End stops the whole application. Files already written stay in the folder.
         On Error GoTo endconvert
         '変換開始
         If GcListB.Items.Count <= 0 Then
@@ -121,6 +121,10 @@ trapfolder:
         ' "C:" and then "C:\SolreZo\sox.exe".
         soxcommand = windowsdrive + "\SolreZo\sox.exe"
 
+        ' Clear and Convert stay disabled while the files are converted, since DoEvents below would
+        ' otherwise run their clicks in the middle of this loop.
+        BtnCls.Enabled = False
+        BtnConvert.Enabled = False
         For k = 0 To GcListB.Items.Count - 1
             ' The bar sits in the middle of each file's share of the range. With 4 files, k=0
             ' gives CInt(12.5)=12 and k=3 gives CInt(87.5)=88, so the value stays below the
@@ -131,6 +135,8 @@ trapfolder:
             ' "a.wav" in the same folder.
             soxterget = System.IO.Path.GetFullPath(tempopath + System.IO.Path.GetFileNameWithoutExtension(soxdirecsoucre) + ".wav")
             hwndrec = VWSoundOpen(soxdirecsoucre, 0, 0, Me.Handle)
+            ' A file that can't be probed leaves the info empty, not holding the previous file's.
+            wfileinfo = New VWFILEINFO
             kk = VWSoundGetFileInfo(hwndrec, wfileinfo)
             ' Only 24-bit sources go to sox. Every other depth goes through VWFileConvert.
             If wfileinfo.BitsPerSample = 24 Then
@@ -159,22 +165,24 @@ trapfolder:
                 If myproc.HasExited = False Then
                     'プロセスを終了する
                     myproc.Kill()
-                    myproc.Dispose()
                 End If
+                ' A sox that failed goes to the error message below.
+                If myproc.ExitCode <> 0 Then GoTo endconvert
+                myproc.Dispose()
             Else
 
 
                 ' A new converter handle is made for each file and released after that file's
-                ' status reaches 100.
+                ' status reaches 100. A nonzero result from either call goes to the error message below.
                 hwndf = VWFileConvertInit()
-                VWFileConvert(hwndf, soxdirecsoucre, soxterget, 0, 2, 0, 0, hwndf)
+                If VWFileConvert(hwndf, soxdirecsoucre, soxterget, 0, 2, 0, 0, hwndf) <> 0 Then GoTo endconvert
                 Dim m As Integer
                 m = 0
 
-                ' &H64 is 100. The loop exits only once the status reported for this handle
+                ' &H64 is 100. The loop exits once the status reported for this handle
                 ' reaches 100, and DoEvents keeps the form painting while it waits.
                 While m < &H64
-                    VWFileConvertGetStatus(hwndf, m)
+                    If VWFileConvertGetStatus(hwndf, m) <> 0 Then GoTo endconvert
                     Application.DoEvents()
                 End While
 
@@ -185,6 +193,8 @@ trapfolder:
             ' The probe handle from VWSoundOpen is closed on both branches before the next file.
             VWSoundClose(hwndrec)
         Next
+        BtnCls.Enabled = True
+        BtnConvert.Enabled = True
 
         ProgressBarResist.Value = 0
         MsgBox("変換が完了しました。", MB_TOPMOST Or MsgBoxStyle.MsgBoxSetForeground, "WAVコンバータ")

@@ -5,6 +5,7 @@
 
 typedef struct {
     pid_t pid;
+    int failed;
 } converter;
 
 void *VWFileConvertInit(void)
@@ -20,20 +21,28 @@ int VWFileConvert(converter *handle, const uint16_t *from, const uint16_t *to, i
     char *argv[] = {"ffmpeg", "-nostdin", "-v", "error", "-y", "-i", source,
                     "-vn", "-c:a", "pcm_s16le", "-f", "wav", target, NULL};
     handle->pid = spawn(argv, NULL);
+    handle->failed = handle->pid < 0;
     free(source);
     free(target);
-    return handle->pid > 0 ? 0 : -1;
+    return handle->failed ? -1 : 0;
 }
 
-/* Sets n to 100 once the conversion has ended (or none runs), and to 0 while it runs. */
+/* Sets n to 0 while the conversion runs and to 100 once it has ended well. Once it has failed,
+   returns -1 and leaves n below 100. */
 int VWFileConvertGetStatus(converter *handle, int *n)
 {
     int status;
-    if (handle->pid > 0 && waitpid(handle->pid, &status, WNOHANG) == 0) {
-        *n = 0;
-        return 0;
+    if (handle->pid > 0) {
+        pid_t ended = waitpid(handle->pid, &status, WNOHANG);
+        if (ended == 0) {
+            *n = 0;
+            return 0;
+        }
+        handle->pid = 0;
+        handle->failed = ended < 0 || !WIFEXITED(status) || WEXITSTATUS(status) != 0;
     }
-    handle->pid = 0;
+    if (handle->failed)
+        return -1;
     *n = 100;
     return 0;
 }

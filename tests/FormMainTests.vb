@@ -145,7 +145,15 @@ Public Class FormMainTests
         Using form As New FormMain
             Drop(form, Path.Combine(source, "sixteen.wav"), Path.Combine(source, "twentyfour.wav"), mp3)
             form.TxtBFolderName.Text = target
-            Assert.Equal({"変換が完了しました。"}, Click(form.BtnConvert))
+            ' While the bar shows a file under way, a click on Clear or Convert would run inside the loop.
+            Dim clickableWhileConverting As New List(Of Boolean)
+            Using watch As New Timer With {.Interval = 1, .Enabled = True}
+                AddHandler watch.Tick, Sub() If form.ProgressBarResist.Value > 0 Then clickableWhileConverting.Add(form.BtnCls.Enabled Or form.BtnConvert.Enabled)
+                Assert.Equal({"変換が完了しました。"}, Click(form.BtnConvert))
+            End Using
+            Assert.NotEmpty(clickableWhileConverting)
+            Assert.DoesNotContain(True, clickableWhileConverting)
+            Assert.True(form.BtnCls.Enabled And form.BtnConvert.Enabled)
             Assert.Equal(0, form.ProgressBarResist.Value)
         End Using
         Assert.Equal(3, Directory.GetFiles(target).Length)
