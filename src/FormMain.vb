@@ -179,9 +179,9 @@ trapfolder:
                 Dim m As Integer
                 m = 0
 
-                ' &H64 is 100. The loop exits once the status reported for this handle
-                ' reaches 100, and DoEvents keeps the form painting while it waits.
-                While m < &H64
+                ' The loop exits once the status reported for this handle reaches 100, and
+                ' DoEvents keeps the form painting while it waits.
+                While m < 100
                     If VWFileConvertGetStatus(hwndf, m) <> 0 Then GoTo endconvert
                     Application.DoEvents()
                 End While
