@@ -78,8 +78,8 @@ trapfolder:
     Private Sub BtnConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnConvert.Click
         Dim tempoverwrite As String
         Dim soxcommand As String
-        Dim soxterget As String
-        Dim soxdirecsoucre As String
+        Dim targetfile As String
+        Dim sourcefile As String
         ' Any runtime error in the conversion, or a conversion that fails, shows one message, then
         ' End stops the whole application. Files already written stay in the folder.
         On Error GoTo endconvert
@@ -130,11 +130,11 @@ trapfolder:
             ' gives CInt(12.5)=12 and k=3 gives CInt(87.5)=88, so the value stays below the
             ' default Maximum of 100.
             ProgressBarResist.Value = CInt(((k + 0.5) / GcListB.Items.Count) * 100)
-            soxdirecsoucre = GcListB.Items.Item(k).Text
+            sourcefile = GcListB.Items.Item(k).Text
             ' The target keeps only the source's base name. "a.mp3" and "a.wma" both map to
             ' "a.wav" in the same folder.
-            soxterget = System.IO.Path.GetFullPath(tempopath + System.IO.Path.GetFileNameWithoutExtension(soxdirecsoucre) + ".wav")
-            hwndrec = VWSoundOpen(soxdirecsoucre, 0, 0, Me.Handle)
+            targetfile = System.IO.Path.GetFullPath(tempopath + System.IO.Path.GetFileNameWithoutExtension(sourcefile) + ".wav")
+            hwndrec = VWSoundOpen(sourcefile, 0, 0, Me.Handle)
             ' A file that can't be probed leaves the info empty, not holding the previous file's.
             wfileinfo = New VWFILEINFO
             kk = VWSoundGetFileInfo(hwndrec, wfileinfo)
@@ -155,7 +155,7 @@ trapfolder:
                 sInfo.UseShellExecute = False
                 sInfo.CreateNoWindow = True
                 'アプリケーションを実行する時の引数を指定する
-                sInfo.Arguments = """" + soxdirecsoucre + """ -b 16 """ + soxterget + """"
+                sInfo.Arguments = """" + sourcefile + """ -b 16 """ + targetfile + """"
                 sInfo.WorkingDirectory = My.Application.Info.DirectoryPath
                 'アプリケーションを起動する
                 myproc = System.Diagnostics.Process.Start(sInfo)
@@ -175,7 +175,7 @@ trapfolder:
                 ' A new converter handle is made for each file and released after that file's
                 ' status reaches 100. A nonzero result from either call goes to the error message below.
                 hwndf = VWFileConvertInit()
-                If VWFileConvert(hwndf, soxdirecsoucre, soxterget, 0, 2, 0, 0, hwndf) <> 0 Then GoTo endconvert
+                If VWFileConvert(hwndf, sourcefile, targetfile, 0, 2, 0, 0, hwndf) <> 0 Then GoTo endconvert
                 Dim m As Integer
                 m = 0
 
