@@ -33,7 +33,7 @@ Partial Class FormMain
         Me.TxtBFolderName = New System.Windows.Forms.TextBox()
         Me.BtnFolderRef = New System.Windows.Forms.Button()
         Me.BtnConvert = New System.Windows.Forms.Button()
-        Me.ProgressBarResist = New System.Windows.Forms.ProgressBar()
+        Me.ProgressBarConvert = New System.Windows.Forms.ProgressBar()
         CType(Me.GcListB, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -129,19 +129,19 @@ Partial Class FormMain
         Me.BtnConvert.Text = "変換"
         Me.BtnConvert.UseVisualStyleBackColor = False
         '
-        'ProgressBarResist
+        'ProgressBarConvert
         '
-        Me.ProgressBarResist.Location = New System.Drawing.Point(12, 448)
-        Me.ProgressBarResist.Name = "ProgressBarResist"
-        Me.ProgressBarResist.Size = New System.Drawing.Size(649, 10)
-        Me.ProgressBarResist.TabIndex = 18
+        Me.ProgressBarConvert.Location = New System.Drawing.Point(12, 448)
+        Me.ProgressBarConvert.Name = "ProgressBarConvert"
+        Me.ProgressBarConvert.Size = New System.Drawing.Size(649, 10)
+        Me.ProgressBarConvert.TabIndex = 18
         '
         'FormMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(677, 477)
-        Me.Controls.Add(Me.ProgressBarResist)
+        Me.Controls.Add(Me.ProgressBarConvert)
         Me.Controls.Add(Me.BtnConvert)
         Me.Controls.Add(Me.BtnFolderRef)
         Me.Controls.Add(Me.TxtBFolderName)
@@ -169,6 +169,6 @@ Partial Class FormMain
     Friend WithEvents TxtBFolderName As System.Windows.Forms.TextBox
     Friend WithEvents BtnFolderRef As System.Windows.Forms.Button
     Friend WithEvents BtnConvert As System.Windows.Forms.Button
-    Friend WithEvents ProgressBarResist As System.Windows.Forms.ProgressBar
+    Friend WithEvents ProgressBarConvert As System.Windows.Forms.ProgressBar
 
 End Class

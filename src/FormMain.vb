@@ -108,7 +108,7 @@ trapfolder:
         Dim k As Integer
         Dim kk As Integer
 
-        ProgressBarResist.Value = 0
+        ProgressBarConvert.Value = 0
         tempoverwrite = ""
 
         '24bit wav用 sox.exe "%1" -b 16 "%2"
@@ -129,7 +129,7 @@ trapfolder:
             ' The bar sits in the middle of each file's share of the range. With 4 files, k=0
             ' gives CInt(12.5)=12 and k=3 gives CInt(87.5)=88, so the value stays below the
             ' default Maximum of 100.
-            ProgressBarResist.Value = CInt(((k + 0.5) / GcListB.Items.Count) * 100)
+            ProgressBarConvert.Value = CInt(((k + 0.5) / GcListB.Items.Count) * 100)
             sourcefile = GcListB.Items.Item(k).Text
             ' The target keeps only the source's base name. "a.mp3" and "a.wma" both map to
             ' "a.wav" in the same folder.
@@ -196,7 +196,7 @@ trapfolder:
         BtnCls.Enabled = True
         BtnConvert.Enabled = True
 
-        ProgressBarResist.Value = 0
+        ProgressBarConvert.Value = 0
         MsgBox("変換が完了しました。", MB_TOPMOST Or MsgBoxStyle.MsgBoxSetForeground, "WAVコンバータ")
         ' This opens the folder as typed in the box, without the appended separator.
         Process.Start("explorer.exe", TxtBFolderName.Text)

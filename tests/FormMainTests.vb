@@ -148,13 +148,13 @@ Public Class FormMainTests
             ' While the bar shows a file under way, a click on Clear or Convert would run inside the loop.
             Dim clickableWhileConverting As New List(Of Boolean)
             Using watch As New Timer With {.Interval = 1, .Enabled = True}
-                AddHandler watch.Tick, Sub() If form.ProgressBarResist.Value > 0 Then clickableWhileConverting.Add(form.BtnCls.Enabled Or form.BtnConvert.Enabled)
+                AddHandler watch.Tick, Sub() If form.ProgressBarConvert.Value > 0 Then clickableWhileConverting.Add(form.BtnCls.Enabled Or form.BtnConvert.Enabled)
                 Assert.Equal({"変換が完了しました。"}, Click(form.BtnConvert))
             End Using
             Assert.NotEmpty(clickableWhileConverting)
             Assert.DoesNotContain(True, clickableWhileConverting)
             Assert.True(form.BtnCls.Enabled And form.BtnConvert.Enabled)
-            Assert.Equal(0, form.ProgressBarResist.Value)
+            Assert.Equal(0, form.ProgressBarConvert.Value)
         End Using
         Assert.Equal(3, Directory.GetFiles(target).Length)
         For Each name In {"sixteen", "twentyfour", "日本語 曲"}
@@ -173,7 +173,7 @@ Public Class FormMainTests
             Drop(form, "/music/a.mp3")
             form.TxtBFolderName.Text = ""
             Assert.Equal({"保存先フォルダーを設定してください。"}, Click(form.BtnConvert))
-            Assert.Equal(0, form.ProgressBarResist.Value)
+            Assert.Equal(0, form.ProgressBarConvert.Value)
         End Using
         Assert.Empty(Directory.GetFileSystemEntries(work))
     End Sub
