@@ -26,7 +26,6 @@ Public Class FormMain
     '変換関連
     Dim fileNames() As String
     Private tempopendir0 As String
-    Private tempopendir As String
     ''' <summary>
     ''' MarshalAs LPWStr hands the paths over as UTF-16 strings. VWSoundOpen is declared the same way.
     ''' </summary>
@@ -76,7 +75,6 @@ trapfolder:
     ''' Converts every listed file into the chosen folder, one at a time on the UI thread.
     ''' </summary>
     Private Sub BtnConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnConvert.Click
-        Dim tempoverwrite As String
         Dim soxcommand As String
         Dim targetfile As String
         Dim sourcefile As String
@@ -106,10 +104,8 @@ trapfolder:
         End If
 
         Dim k As Integer
-        Dim kk As Integer
 
         ProgressBarConvert.Value = 0
-        tempoverwrite = ""
 
         '24bit wav用 sox.exe "%1" -b 16 "%2"
         Dim windowsdir As String
@@ -137,7 +133,7 @@ trapfolder:
             hwndrec = VWSoundOpen(sourcefile, 0, 0, Me.Handle)
             ' A file that can't be probed leaves the info empty, not holding the previous file's.
             wfileinfo = New VWFILEINFO
-            kk = VWSoundGetFileInfo(hwndrec, wfileinfo)
+            VWSoundGetFileInfo(hwndrec, wfileinfo)
             ' Only 24-bit sources go to sox. Every other depth goes through VWFileConvert.
             If wfileinfo.BitsPerSample = 24 Then
                 'soxで処理
